@@ -115,8 +115,8 @@ Partial Public Class EconomicInd
 
                     If noticeableflg = True Then
                         '有効月の動的判定
-                        If IsNumeric(item(9)) = True And ((item(9) >= "1" And item(9) <= "12") Or (item(9) >= "21" And item(9) <= "26")) Then
-                            If item(9) >= "21" Then
+                        If IsNumeric(item(9)) = True And ((Val(item(9)) >= 1 And Val(item(9)) <= 12) Or (Val(item(9)) >= 21 And Val(item(9)) <= 26)) Then
+                            If Val(item(9)) >= 21 Then
                                 '月が３区分の中に含まれなければ、新表示しない
                                 If CInt(Format(Now, "MM")) Mod (CInt(item(9)) - 20) <> 0 Then
                                     noticeableflg = False
@@ -248,8 +248,8 @@ Partial Public Class EconomicInd
 
                     If noticeableflg = True Then
                         '有効月の動的判定
-                        If IsNumeric(item(9)) = True And ((item(9) >= "1" And item(9) <= "12") Or (item(9) >= "21" And item(9) <= "26")) Then
-                            If item(9) >= "21" Then
+                        If IsNumeric(item(9)) = True And ((Val(item(9)) >= 1 And Val(item(9)) <= 12) Or (Val(item(9)) >= 21 And Val(item(9)) <= 26)) Then
+                            If Val(item(9)) >= 21 Then
                                 '月が３区分の中に含まれなければ、新表示しない
                                 If CInt(Format(Now, "MM")) Mod (CInt(item(9)) - 20) <> 0 Then
                                     noticeableflg = False

@@ -76,7 +76,7 @@ Partial Public Class EconomicInd
         End If
     End Sub
 
-    Private Sub subGetDravatixRege(ByRef Index As Short)
+    Private Sub subGetKtecRege(ByRef Index As Short)
 
         Select Case Index
             Case 100

@@ -15,6 +15,8 @@ Partial Public Class EconomicInd
     Private Declare Function mciSendString Lib "winmm.dll" Alias "mciSendStringA" (ByRef lpstrCommand As String, ByRef lpstrReturnString As String, ByVal uReturnLength As Integer, ByVal hwndCallback As Integer) As Integer
 
     Dim oHttpStatus As Boolean
+    Dim ObjWebResponse As String  '⇒ GetoHttpが受信した本文
+    Dim Cookie As New System.Net.CookieContainer
 
     Dim strURI As String  '⇒ 受信するURI
     Dim apppath As String

@@ -1,0 +1,39 @@
+Imports System.Reflection
+
+''' <summary>
+''' Reaches the form's private members as its own events do, and the data files that the program
+''' keeps beside its assembly.
+''' </summary>
+Friend Module FormAccess
+    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
+
+    Public Const CalendarFile As String = "経済指標発表カレンダー.txt"
+    Public Const ValidCalendarFile As String = "有効経済指標発表カレンダー.txt"
+    Public Const NoticeCountryFile As String = "経済指標通知国（通貨コード）および重要度.txt"
+
+    Public Function CallMember(target As Object, name As String, ParamArray args() As Object) As Object
+        Dim type As Type = If(TypeOf target Is Type, DirectCast(target, Type), target.GetType())
+        Return type.GetMethod(name, Members).Invoke(If(TypeOf target Is Type, Nothing, target), args)
+    End Function
+
+    Public Function FieldOf(form As EconomicInd, name As String) As Object
+        Return GetType(EconomicInd).GetField(name, Members).GetValue(form)
+    End Function
+
+    Public Sub SetField(form As EconomicInd, name As String, value As Object)
+        GetType(EconomicInd).GetField(name, Members).SetValue(form, value)
+    End Sub
+
+    ''' <summary>The program's own folder (My.Application.Info.DirectoryPath).</summary>
+    Public Function ProgramFolder() As String
+        Return Path.GetDirectoryName(GetType(EconomicInd).Assembly.Location)
+    End Function
+
+    Public Sub WriteLines(folder As String, name As String, ParamArray lines() As String)
+        File.WriteAllLines(Path.Combine(folder, name), lines, Text.Encoding.Default)
+    End Sub
+
+    Public Function ReadLines(folder As String, name As String) As String()
+        Return File.ReadAllLines(Path.Combine(folder, name), Text.Encoding.Default)
+    End Function
+End Module

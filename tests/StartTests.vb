@@ -1,0 +1,43 @@
+Public Class StartTests
+
+    <Fact>
+    Public Sub OpeningTheFormResortsTheCalendarAndWritesTheNoticeCountryFile()
+        Dim folder = ProgramFolder()
+        Dim today = Format(Now, "yyyy/MM/dd")
+        Dim tomorrow = Format(Now.AddDays(1), "yyyy/MM/dd")
+        File.Delete(Path.Combine(folder, NoticeCountryFile))
+        WriteLines(folder, CalendarFile, "経済指標発表日,経済指標発表時刻",
+                   tomorrow & ",09:00:00,2,EUR,明日の指標",
+                   today & ",23:59:00,2,USD,今日の指標",
+                   "2000/01/01,08:00:00,1,ORG,毎日の通知")
+
+        Using form As New EconomicInd
+            form.Show()
+            Assert.StartsWith("重要経済指標発表通知　Ver.", form.Text)
+            Assert.Equal(1, FieldOf(form, "noticecount"))
+        End Using
+
+        Dim calendar = ReadLines(folder, CalendarFile)
+        Assert.Equal(13, calendar.Length)
+        Assert.StartsWith("経済指標発表日,経済指標発表時刻,重要度", calendar(0))
+        Assert.Equal({"2000/01/01,08:00:00,1,ORG,毎日の通知", today & ",23:59:00,2,USD,今日の指標", tomorrow & ",09:00:00,2,EUR,明日の指標"}, calendar.Skip(10).ToArray())
+        Dim notice = ReadLines(folder, NoticeCountryFile)
+        Assert.Contains("USD,2", notice)
+        Assert.Contains("//EUR,2", notice)
+        Assert.Contains("//ユーロ,2", notice)
+    End Sub
+
+    <Fact>
+    Public Sub NoticeCountAcceptsOneToFiveAndFloorsDecimals()
+        Using form As New EconomicInd
+            Dim box = form.Controls("Notice_Numbrer")
+            For Each accepted In {("3.7", "3"), ("5.9", "5"), ("1", "1")}
+                box.Text = accepted.Item1
+                CallMember(form, "Notice_Numbrer_Leave", box, EventArgs.Empty)
+                Assert.Equal(accepted.Item2, box.Text)
+                Assert.Equal(accepted.Item2, FieldOf(form, "SaveNotice_Numbrer"))
+            Next
+        End Using
+    End Sub
+
+End Class
