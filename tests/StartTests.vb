@@ -28,6 +28,19 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub TheNoticeLineCountsDownToTheNextRelease()
+        Dim folder = ProgramFolder()
+        WriteLines(folder, NoticeCountryFile, "経済指標通知国（通貨コード）,重要度", "USD,2")
+        WriteLines(folder, CalendarFile, "経済指標発表日", Format(Now.AddMinutes(40), "yyyy/MM/dd,HH:mm:00") & ",2,USD,四十分後の指標")
+
+        Using form As New EconomicInd
+            form.Show()
+            CallMember(form, "Timer1_Tick", form, EventArgs.Empty)
+            Assert.Matches("^次の重要な経済指標の発表時刻まで 4[01] 分です。$", form.Controls("Notice_Text").Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NoticeCountAcceptsOneToFiveAndFloorsDecimals()
         Using form As New EconomicInd
             Dim box = form.Controls("Notice_Numbrer")
