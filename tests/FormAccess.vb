@@ -5,15 +5,14 @@ Imports System.Reflection
 ''' keeps beside its assembly.
 ''' </summary>
 Friend Module FormAccess
-    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public
+    Private Const Members As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
 
     Public Const CalendarFile As String = "経済指標発表カレンダー.txt"
     Public Const ValidCalendarFile As String = "有効経済指標発表カレンダー.txt"
     Public Const NoticeCountryFile As String = "経済指標通知国（通貨コード）および重要度.txt"
 
-    Public Function CallMember(target As Object, name As String, ParamArray args() As Object) As Object
-        Dim type As Type = If(TypeOf target Is Type, DirectCast(target, Type), target.GetType())
-        Return type.GetMethod(name, Members).Invoke(If(TypeOf target Is Type, Nothing, target), args)
+    Public Function CallMember(form As EconomicInd, name As String, ParamArray args() As Object) As Object
+        Return GetType(EconomicInd).GetMethod(name, Members).Invoke(form, args)
     End Function
 
     Public Function FieldOf(form As EconomicInd, name As String) As Object

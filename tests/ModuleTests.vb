@@ -1,24 +1,28 @@
 Public Class ModuleTests
     Private ReadOnly [module] As Type = GetType(EconomicInd).Assembly.GetType("WindowsApplication1.EconomicInd_Module1")
 
+    ''' <summary>Calls token as the form does and gives back its data() and count.</summary>
+    Private Function CallToken(text As String, separator As String, data As String()) As (Data As String(), Count As Integer)
+        Dim args As Object() = {text, separator, data, 0}
+        [module].GetMethod("token").Invoke(Nothing, args)
+        Return (DirectCast(args(2), String()), CInt(args(3)))
+    End Function
+
     <Fact>
     Public Sub TokenSplitsAtEachSeparatorAndCountsTheFields()
         Dim data(10) As String
         data(0) = "untouched"
-        Dim args As Object() = {"a,b,,c", ",", data, 0}
-        [module].GetMethod("token").Invoke(Nothing, args)
-        Assert.Equal(4, args(3))
-        Assert.Equal({"untouched", "a", "b", "", "c"}, DirectCast(args(2), String()).Take(5).ToArray())
+        Dim result = CallToken("a,b,,c", ",", data)
+        Assert.Equal(4, result.Count)
+        Assert.Equal({"untouched", "a", "b", "", "c"}, result.Data.Take(5).ToArray())
 
-        args = {"金融政策日銀会合", "日銀", data, 0}
-        [module].GetMethod("token").Invoke(Nothing, args)
-        Assert.Equal(2, args(3))
-        Assert.Equal("会合", DirectCast(args(2), String())(2))
+        result = CallToken("金融政策日銀会合", "日銀", data)
+        Assert.Equal(2, result.Count)
+        Assert.Equal("会合", result.Data(2))
 
-        args = {"USD", ",", data, 0}
-        [module].GetMethod("token").Invoke(Nothing, args)
-        Assert.Equal(1, args(3))
-        Assert.Equal("USD", DirectCast(args(2), String())(1))
+        result = CallToken("USD", ",", data)
+        Assert.Equal(1, result.Count)
+        Assert.Equal("USD", result.Data(1))
     End Sub
 
     <Fact>
