@@ -32,7 +32,7 @@ Partial Public Class EconomicInd
                    & "<IMPORTANCE>(?<importance>.*?)</IMPORTANCE>"
         regRule = New Regex(strPattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         tokencount = 0
-        strURI = "https://www.rakuten-sec.co.jp/web/market/ginfo_calendar/keizai_calendar_all_" & yyyyMM & ".xml"
+        strURI = My.MySettings.Default.EconomicIndURI & yyyyMM & ".xml"
 
         GetoHttp(strURI, "Get_" & yyyyMM & "の経済カレンダー ")
         strPattern = "<NO>.*?<DATE>(?<EconomicDate>.*?)<.*?" _
@@ -53,10 +53,10 @@ Partial Public Class EconomicInd
             EconomicInd_Module1.token(strEconomicTime, ":", token, tokencount)
             'The time 24:00 from now on
             If IsDate(strEconomicDate) And IsNumeric(token(1)) Then
-                ' Hours of 24 or more roll into the next day: "03/31" at "26:30" becomes "04/01"
-                ' at "2:30".
+                ' Hours of 24 or more roll into the next day: "2024/03/31" at "26:30" becomes
+                ' "2024/04/01" at "2:30".
                 If CDbl(token(1)) >= 24 Then
-                    strEconomicDate = Format(CDate(strEconomicDate).AddDays(+1), "MM/dd")
+                    strEconomicDate = Format(CDate(strEconomicDate).AddDays(+1), "yyyy/MM/dd")
                     strEconomicTime = CDbl(token(1)) - 24 & ":" & token(2)
                 End If
             End If
@@ -121,7 +121,7 @@ Partial Public Class EconomicInd
                    & "index"">(?<name>.*?)</td"
         regRule = New Regex(strPattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         tokencount = 0
-        strURI = "http://www.klug-data.jp/nomurajoy/?y=" & Mid(yyyyMM, 1, 4) & "&m=" & Mid(yyyyMM, 5, 2) & "&d=1&type=month"
+        strURI = My.MySettings.Default.EconomicInd2URI & "?y=" & Mid(yyyyMM, 1, 4) & "&m=" & Mid(yyyyMM, 5, 2) & "&d=1&type=month"
 
         GetoHttp(strURI, "Get_" & yyyyMM & "の経済カレンダー２ ")
         strPattern = "tr class=""tHead(?<importance>..)"">.*?" _

@@ -32,6 +32,36 @@ Friend Module FormAccess
         File.WriteAllLines(Path.Combine(folder, name), lines, Text.Encoding.Default)
     End Sub
 
+    Public Function NewFolder() As String
+        Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    End Function
+
+    ''' <summary>A port on 127.0.0.1 that nothing listens on.</summary>
+    Public Function FreePort() As Integer
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        FreePort = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+    End Function
+
+    Private CalendarSiteData As String
+
+    ''' <summary>
+    ''' Gives the calendar-site stand-in these events ("yyyy/MM/dd,HH:mm,importance,currency,country,
+    ''' name[,COMP[,MON]]"); the first call starts it and points the program's two addresses at it.
+    ''' </summary>
+    Public Sub ServeCalendar(ParamArray events() As String)
+        If CalendarSiteData Is Nothing Then
+            CalendarSiteData = Path.Combine(NewFolder(), "calendar.txt")
+            Dim port = FreePort()
+            CalendarSite.Start(port, CalendarSiteData)
+            Dim settings = CType(GetType(EconomicInd).Assembly.GetType("WindowsApplication1.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+            settings("EconomicIndURI") = "http://127.0.0.1:" & port & "/web/keizai_calendar_all_"
+            settings("EconomicInd2URI") = "http://127.0.0.1:" & port & "/nomurajoy/"
+        End If
+        File.WriteAllLines(CalendarSiteData, events, Text.Encoding.UTF8)
+    End Sub
+
     Public Function ReadLines(folder As String, name As String) As String()
         Return File.ReadAllLines(Path.Combine(folder, name), Text.Encoding.Default)
     End Function

@@ -2,7 +2,7 @@ Public Class TodayListTests
 
     <Fact>
     Public Sub TodaysListHoldsTodaysWatchedLinesThatTheirColumnsAllow()
-        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim folder = NewFolder()
         Dim today = Format(Now, "yyyy/MM/dd")
         Dim weekday = Microsoft.VisualBasic.Weekday(Now)
         Dim otherWeekday = weekday Mod 7 + 1

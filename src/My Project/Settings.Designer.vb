@@ -105,6 +105,23 @@ Namespace My
             End Set
         End Property
 
+        ' The calendar sites' address prefixes (SetEconomicInd, SetEconomicInd2), read from the .exe's config.
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://www.rakuten-sec.co.jp/web/market/ginfo_calendar/keizai_calendar_all_")> _
+        Public ReadOnly Property EconomicIndURI() As String
+            Get
+                Return CType(Me("EconomicIndURI"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://www.klug-data.jp/nomurajoy/")> _
+        Public ReadOnly Property EconomicInd2URI() As String
+            Get
+                Return CType(Me("EconomicInd2URI"), String)
+            End Get
+        End Property
+
     End Class
 
 End Namespace
