@@ -10,6 +10,11 @@ Namespace My
 
         Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
             If My.Application.SaveMySettingsOnExit Then
+                ' Mono writes a setting that still holds its default as an empty value; set again,
+                ' the default itself is written.
+                For Each value As Global.System.Configuration.SettingsPropertyValue In defaultInstance.PropertyValues
+                    If value.UsingDefaultValue Then value.PropertyValue = value.PropertyValue
+                Next
                 defaultInstance.Save()
             End If
         End Sub
