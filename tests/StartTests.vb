@@ -35,11 +35,12 @@ Public Class StartTests
         Dim month = Format(Now, "yyyy/MM")
         File.Delete(Path.Combine(folder, CalendarFile))
         File.Delete(Path.Combine(folder, NoticeCountryFile))
+        File.Delete(Path.Combine(folder, ValidCalendarFile))
         ServeCalendar(month & "/10,25:30,3,USD,米国,雇用統計",
                       month & "/12,22:30,2,EUR,ユーロ,消費者物価指数,前年比,11月",
                       month & "/13,10:00,3,,日本,通貨のない指標",
                       month & "/14,10:00,-,GBP,英国,重要度のない指標",
-                      Format(Now.AddMonths(2), "yyyy/MM") & "/05,09:00,2,JPY,日本,二か月後の指標",
+                      Format(Now.AddMonths(2), "yyyy/MM") & "/05,09:00,2,USD,米国,二か月後の指標",
                       Format(Now.AddMonths(3), "yyyy/MM") & "/05,09:00,2,JPY,日本,三か月後の指標")
 
         Using form As New EconomicInd
@@ -49,10 +50,10 @@ Public Class StartTests
         ' 25:30 rolls to 01:30 of the next day; "*" COMP and MON are left out.
         Assert.Equal({month & "/11,01:30:00,3,USD,雇用統計",
                       month & "/12,22:30:00,2,EUR,11月消費者物価指数（前年比）",
-                      Format(Now.AddMonths(2), "yyyy/MM") & "/05,09:00:00,2,JPY,二か月後の指標"},
+                      Format(Now.AddMonths(2), "yyyy/MM") & "/05,09:00:00,2,USD,二か月後の指標"},
                      ReadLines(folder, CalendarFile).Skip(10).ToArray())
         Assert.Contains("USD,2", ReadLines(folder, NoticeCountryFile))
-        Assert.True(File.Exists(Path.Combine(folder, ValidCalendarFile)))
+        Assert.Equal(Format(Now.AddMonths(2), "yyyy/MM") & "/05,09:00:00,2,USD,二か月後の指標", ReadLines(folder, ValidCalendarFile).Last())
     End Sub
 
     <Fact>
