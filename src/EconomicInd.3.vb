@@ -49,7 +49,7 @@ Partial Public Class EconomicInd
         ktecpath = ktecpath & "KTEC\"
 
         'エージェント名分割
-        TOKEN(AgentFullPath, "\", tokens, count)
+        TOKEN(AgentFullPath, IO.Path.DirectorySeparatorChar, tokens, count)
         ' Keeps the file name without its extension. For example, D:\chars\name.acs shows name. A
         ' name containing a dot is cut at its first dot.
         TOKEN(tokens(count), ".", FileName, i2)
@@ -65,9 +65,10 @@ Partial Public Class EconomicInd
         Me.Text = "重要経済指標発表通知　Ver.　" & Format(My.Application.Info.Version.Major, "00") & "." & Format(My.Application.Info.Version.Minor, "00") & "." & Format(My.Application.Info.Version.Revision, "00")
         ToolTip1.SetToolTip(Notice_Time_Label, "｛SHIFT｝＋｛CTRL｝＋ 右クリック：経済指標発表日時を取得")
 
-        ' VB And does not short-circuit, so all three checks always run. When any check fails,
-        ' Economic_Agent stays Nothing and Agent_init is still called.
-        If AgentFullPath <> "" And Dir(AgentFullPath) <> "" And Dir("C:\Windows\Msagent\Agentsvr.exe") <> "" Then
+        ' The Agent server is connected whenever it is present, so that a character chosen later
+        ' in the session can be loaded. Without it Economic_Agent stays Nothing and Agent_init is
+        ' still called.
+        If Dir("C:\Windows\Msagent\Agentsvr.exe") <> "" Then
             Economic_Agent = New AgentObjects.AgentClass
             Economic_Agent.Connected = True
         End If

@@ -480,7 +480,7 @@ Partial Public Class EconomicInd
     '******************************************
     ' * Agent検索ボタンが押されたとき
     '******************************************
-    Private Sub Agent_Command_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Agent_Command_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Agent_Command.Click
         Dim i As Integer
         Dim wdt As Integer
         Dim data1(100) As String
@@ -501,7 +501,7 @@ Partial Public Class EconomicInd
             OpenFileDialog1.Multiselect = False
 
             '///フォルダー名とファイル名を取得
-            Call token(AgentFullPath, "\", data1, wdt)
+            Call token(AgentFullPath, IO.Path.DirectorySeparatorChar, data1, wdt)
             '///フォルダー名+\の文字列を生成
             basepath = ""
             For i = 1 To wdt - 1
@@ -518,7 +518,7 @@ Partial Public Class EconomicInd
             OpenFileDialog1.ShowDialog()   '//ファイル名選択
 
             If CommonDialogFileOk = True Then
-                Call token(OpenFileDialog1.FileName, "\", data1, wdt)
+                Call token(OpenFileDialog1.FileName, IO.Path.DirectorySeparatorChar, data1, wdt)
                 Call token(data1(wdt), ".", data2, wdt)
                 ' Shows the file name up to its first ".". Example: "a.acs" shows "a".
                 Agent_Text.Text = data2(1)
@@ -539,11 +539,11 @@ Partial Public Class EconomicInd
     ' *　ファイル名(txt)が入力されたとき
     ' *　ファイルオープン
     '******************************************
-    Private Sub Agent_Text_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Agent_Text_Leave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Agent_Text.Leave
         Dim data1(100) As String
         Dim data2(100) As String
         Dim wdt As Integer
-        Call token(AgentFullPath, "\", data1, wdt)
+        Call token(AgentFullPath, IO.Path.DirectorySeparatorChar, data1, wdt)
         Call token(data1(wdt), ".", data2, wdt)
         ' Overwrites whatever was typed with the name taken from AgentFullPath, so typing alone
         ' does not change which file is loaded.
@@ -554,7 +554,7 @@ Partial Public Class EconomicInd
         Call Agent_init()
     End Sub
 
-    Private Sub Agent_Text_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Agent_Text_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Agent_Text.DoubleClick
 
         Dim i As Integer
         Dim wdt As Integer
@@ -567,7 +567,7 @@ Partial Public Class EconomicInd
         OpenFileDialog1.Multiselect = False
 
         '///フォルダー名とファイル名を取得
-        Call token(AgentFullPath, "\", data1, wdt)
+        Call token(AgentFullPath, IO.Path.DirectorySeparatorChar, data1, wdt)
         '///フォルダー名+\の文字列を生成
         basepath = ""
         For i = 1 To wdt - 1
@@ -584,7 +584,7 @@ Partial Public Class EconomicInd
         OpenFileDialog1.ShowDialog()                         '//ファイル名選択
 
         If CommonDialogFileOk = True Then
-            Call token(OpenFileDialog1.FileName, "\", data1, wdt)
+            Call token(OpenFileDialog1.FileName, IO.Path.DirectorySeparatorChar, data1, wdt)
             Call token(data1(wdt), ".", data2, wdt)
             Agent_Text.Text = data2(1)
 
@@ -642,7 +642,7 @@ Partial Public Class EconomicInd
         End If
     End Sub
 
-    Private Sub OpenFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub OpenFileDialog1_FileOk(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenFileDialog1.FileOk
         CommonDialogFileOk = True
     End Sub
 End Class

@@ -1,7 +1,7 @@
 Partial Public Class EconomicInd
     Inherits System.Windows.Forms.Form
 
-    Private Sub Agent_Label_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Agent_Label_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Agent_Label.MouseDown
         Dim InputTestMsg As String = ""
 
         '       押されたボタンの確認
@@ -32,7 +32,7 @@ Partial Public Class EconomicInd
         Agent_Text.Text = AgentFullPath
     End Sub
 
-    Private Sub Agent_Label_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Agent_Label_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Agent_Label.DoubleClick
         If MsgBox("経済指標の発表もＡｇｅｎｔキャラクタで全て通知しますか？", vbYesNo + vbInformation, "EconomicInd") = MsgBoxResult.Yes Then
             AgentOnly = True
             Agent_Label.ForeColor = Color.Red
@@ -208,7 +208,7 @@ Partial Public Class EconomicInd
         Notice_Text.Text = ""
     End Sub
 
-    Private Sub Agent_Command_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Agent_Command_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Agent_Command.MouseDown
         Dim WorkStr As String
         Dim Result() As String = New String(10) {} ' Result variable.
         '       押されたボタンの確認

@@ -44,6 +44,11 @@ Friend Module FormAccess
         probe.Stop()
     End Function
 
+    ''' <summary>The program's My.MySettings.Default.</summary>
+    Public Function ProgramSettings() As Configuration.ApplicationSettingsBase
+        Return CType(GetType(EconomicInd).Assembly.GetType("WindowsApplication1.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+    End Function
+
     Private CalendarSiteData As String
 
     ''' <summary>
@@ -55,7 +60,7 @@ Friend Module FormAccess
             CalendarSiteData = Path.Combine(NewFolder(), "calendar.txt")
             Dim port = FreePort()
             CalendarSite.Start(port, CalendarSiteData)
-            Dim settings = CType(GetType(EconomicInd).Assembly.GetType("WindowsApplication1.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+            Dim settings = ProgramSettings()
             settings("EconomicIndURI") = "http://127.0.0.1:" & port & "/web/keizai_calendar_all_"
             settings("EconomicInd2URI") = "http://127.0.0.1:" & port & "/nomurajoy/"
         End If

@@ -1,0 +1,88 @@
+Imports System.Reflection
+
+Public Class AgentTests
+
+    ''' <summary>
+    ''' Lays the Agent server placeholder where the code looks for it, a character file and an
+    ''' empty character setting (a first start), and records what reaches the Agent stand-in.
+    ''' </summary>
+    Private Function FirstStartWithAgentServer(ByRef character As String) As StringWriter
+        ' MONO_IOMAP looks for C:\Windows\Msagent\Agentsvr.exe below the current folder.
+        File.WriteAllText(Directory.CreateDirectory(Path.Combine(Environment.CurrentDirectory, "C:/Windows/Msagent")).FullName & "/Agentsvr.exe", "")
+        character = Path.Combine(NewFolder(), "merlin.acs")
+        File.WriteAllText(character, "")
+        ProgramSettings()("agentcharctor") = ""
+        Dim requests As New StringWriter
+        Console.SetOut(requests)
+        Return requests
+    End Function
+
+    Private Sub RaiseOn(target As Object, onEvent As String, args As EventArgs)
+        target.GetType().GetMethod(onEvent, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, {args})
+    End Sub
+
+    Private Function Requests(writer As StringWriter) As String()
+        Return writer.ToString().Split({vbLf, vbCr}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    <Fact>
+    Public Sub CharacterChosenOnAFirstStartIsLoadedAndSpeaks()
+        Dim character As String = Nothing
+        Dim writer = FirstStartWithAgentServer(character)
+        Using form As New EconomicInd
+            form.Show()
+            ' What 検索 does once the dialog's FileOk has set CommonDialogFileOk.
+            SetField(form, "AgentFullPath", character)
+            CallMember(form, "Agent_init")
+            CallMember(form, "Agent_Speak", "テストです。")
+        End Using
+        Assert.Equal({"Agent: Load Agentid " & character, "Agent Agentid: Show", "Agent Agentid: Play Announce",
+                      "Agent Agentid: Speak テストです。", "Agent Agentid: Play Wave", "Agent Agentid: Hide"},
+                     Requests(writer).Where(Function(line) Not line.Contains(" = ")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub LeavingTheAgentFieldReloadsTheCharacterUnderItsShortName()
+        Dim character As String = Nothing
+        Dim writer = FirstStartWithAgentServer(character)
+        Using form As New EconomicInd
+            form.Show()
+            SetField(form, "AgentFullPath", character)
+            CallMember(form, "Agent_init")
+            Dim field = form.Controls("Agent_Text")
+            field.Text = "typed"
+            RaiseOn(field, "OnLeave", EventArgs.Empty)
+            Assert.Equal("merlin", field.Text)
+        End Using
+        Assert.Equal({"Agent: Load Agentid " & character, "Agent: Unload Agentid", "Agent: Load Agentid " & character},
+                     Requests(writer).Where(Function(line) line.Contains("Load") Or line.Contains("Unload")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TheDialogsFileOkSetsCommonDialogFileOk()
+        Using form As New EconomicInd
+            Dim dialog = CType(FieldOf(form, "_OpenFileDialog1"), Windows.Forms.OpenFileDialog)
+            RaiseOn(dialog, "OnFileOk", New ComponentModel.CancelEventArgs)
+            Assert.True(CBool(FieldOf(form, "CommonDialogFileOk")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub KitchenTimerAlarmShowsStopAndAClickOnItTurnsBackToSearch()
+        Using form As New EconomicInd
+            form.Show()
+            Dim button = CType(form.Controls("Agent_Command"), Windows.Forms.Button)
+            SetField(form, "administratorpasscheck", True)
+            SetField(form, "TimerNumber", 1)
+            SetField(form, "KitchenTimer", Now.AddMinutes(-2))
+            CallMember(form, "Timer1_Tick", form, EventArgs.Empty)
+            Assert.Equal("停止", button.Text)
+            Assert.Equal(Drawing.Color.Red, button.ForeColor)
+
+            button.PerformClick()
+            Assert.Equal("検索", button.Text)
+            Assert.Equal(Drawing.SystemColors.ControlText, button.ForeColor)
+        End Using
+    End Sub
+
+End Class
