@@ -3,18 +3,21 @@ Imports System.Reflection
 Public Class AgentTests
 
     ''' <summary>
-    ''' Lays the Agent server placeholder where the code looks for it, a character file and an
-    ''' empty character setting (a first start), and records what reaches the Agent stand-in.
+    ''' A first start (no character set) with the Agent server placeholder where the code looks
+    ''' for it, then the character chosen as 検索 does once the dialog's FileOk has set
+    ''' CommonDialogFileOk. What reaches the Agent stand-in is written to requests.
     ''' </summary>
-    Private Function FirstStartWithAgentServer(ByRef character As String) As StringWriter
+    Private Function FirstStartChoosingCharacter(character As String, requests As StringWriter) As EconomicInd
         ' MONO_IOMAP looks for C:\Windows\Msagent\Agentsvr.exe below the current folder.
         File.WriteAllText(Directory.CreateDirectory(Path.Combine(Environment.CurrentDirectory, "C:/Windows/Msagent")).FullName & "/Agentsvr.exe", "")
-        character = Path.Combine(NewFolder(), "merlin.acs")
         File.WriteAllText(character, "")
         ProgramSettings()("agentcharctor") = ""
-        Dim requests As New StringWriter
         Console.SetOut(requests)
-        Return requests
+        Dim form As New EconomicInd
+        form.Show()
+        SetField(form, "AgentFullPath", character)
+        CallMember(form, "Agent_init")
+        Return form
     End Function
 
     Private Sub RaiseOn(target As Object, onEvent As String, args As EventArgs)
@@ -27,13 +30,9 @@ Public Class AgentTests
 
     <Fact>
     Public Sub CharacterChosenOnAFirstStartIsLoadedAndSpeaks()
-        Dim character As String = Nothing
-        Dim writer = FirstStartWithAgentServer(character)
-        Using form As New EconomicInd
-            form.Show()
-            ' What 検索 does once the dialog's FileOk has set CommonDialogFileOk.
-            SetField(form, "AgentFullPath", character)
-            CallMember(form, "Agent_init")
+        Dim character = Path.Combine(NewFolder(), "merlin.acs")
+        Dim writer As New StringWriter
+        Using form = FirstStartChoosingCharacter(character, writer)
             CallMember(form, "Agent_Speak", "テストです。")
         End Using
         Assert.Equal({"Agent: Load Agentid " & character, "Agent Agentid: Show", "Agent Agentid: Play Announce",
@@ -43,12 +42,9 @@ Public Class AgentTests
 
     <Fact>
     Public Sub LeavingTheAgentFieldReloadsTheCharacterUnderItsShortName()
-        Dim character As String = Nothing
-        Dim writer = FirstStartWithAgentServer(character)
-        Using form As New EconomicInd
-            form.Show()
-            SetField(form, "AgentFullPath", character)
-            CallMember(form, "Agent_init")
+        Dim character = Path.Combine(NewFolder(), "merlin.acs")
+        Dim writer As New StringWriter
+        Using form = FirstStartChoosingCharacter(character, writer)
             Dim field = form.Controls("Agent_Text")
             field.Text = "typed"
             RaiseOn(field, "OnLeave", EventArgs.Empty)
