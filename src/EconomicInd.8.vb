@@ -20,7 +20,9 @@ Partial Public Class EconomicInd
                     Agent_Speak(InputTestMsg)
                 End If
 
-            ElseIf ModifierKeys = Keys.Control Then   '       [ctrl]＋クリック
+                ' The list is kept for the administrator only (Timer1_Tick); without it there is
+                ' nothing to copy, and Clipboard.SetText refuses an empty text.
+            ElseIf ModifierKeys = Keys.Control And ClipToolTip1Alldata <> "" Then   '       [ctrl]＋クリック
                 If MsgBox("これから発表される重要な経済指標をクリップボードにコピーしますか？", vbYesNo + vbInformation, "重要経済指標発表通知") = MsgBoxResult.Yes Then
                     Clipboard.SetText(ClipToolTip1Alldata)
                 End If
