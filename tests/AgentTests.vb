@@ -2,13 +2,6 @@ Imports System.Reflection
 
 Public Class AgentTests
 
-    ''' <summary>A calendar in the program's folder, and the same release on the site for the first of a month.</summary>
-    Private Sub LayCalendar()
-        Dim tomorrow = Format(Now.AddDays(1), "yyyy/MM/dd")
-        ServeCalendar(tomorrow & ",09:00,2,USD,米国,明日の指標")
-        WriteLines(ProgramFolder(), CalendarFile, "経済指標発表日,経済指標発表時刻", tomorrow & ",09:00:00,2,USD,明日の指標")
-    End Sub
-
     ''' <summary>
     ''' A first start (no character set) with the Agent server placeholder where the code looks
     ''' for it, then the character chosen as 検索 does once the dialog's FileOk has set
@@ -19,7 +12,7 @@ Public Class AgentTests
         File.WriteAllText(Directory.CreateDirectory(Path.Combine(Environment.CurrentDirectory, "C:/Windows/Msagent")).FullName & "/Agentsvr.exe", "")
         File.WriteAllText(character, "")
         ProgramSettings()("agentcharctor") = ""
-        LayCalendar()
+        LayCalendar(Format(Now.AddDays(1), "yyyy/MM/dd") & ",09:00,2,USD,米国,明日の指標")
         Console.SetOut(requests)
         Dim form As New EconomicInd
         form.Show()
@@ -73,7 +66,7 @@ Public Class AgentTests
 
     <Fact>
     Public Sub KitchenTimerAlarmShowsStopAndAClickOnItTurnsBackToSearch()
-        LayCalendar()
+        LayCalendar(Format(Now.AddDays(1), "yyyy/MM/dd") & ",09:00,2,USD,米国,明日の指標")
         Using form As New EconomicInd
             form.Show()
             Dim button = CType(form.Controls("Agent_Command"), Windows.Forms.Button)

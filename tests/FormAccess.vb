@@ -67,6 +67,16 @@ Friend Module FormAccess
         File.WriteAllLines(CalendarSiteData, events, Text.Encoding.UTF8)
     End Sub
 
+    ''' <summary>
+    ''' Writes these events (as ServeCalendar takes them, times before 24:00) to the calendar in the
+    ''' program's folder, and serves them for the start's download on the first of a month.
+    ''' </summary>
+    Public Sub LayCalendar(ParamArray events() As String)
+        ServeCalendar(events)
+        WriteLines(ProgramFolder(), CalendarFile, {"経済指標発表日,経済指標発表時刻"}.Concat(
+                   events.Select(Function(line) Text.RegularExpressions.Regex.Replace(line, "^([^,]*,[^,]*)(,[^,]*,[^,]*),[^,]*(,[^,]*).*$", "$1:00$2$3"))).ToArray())
+    End Sub
+
     Public Function ReadLines(folder As String, name As String) As String()
         Return File.ReadAllLines(Path.Combine(folder, name), Text.Encoding.Default)
     End Function

@@ -60,7 +60,7 @@ Public Class StartTests
     Public Sub TheNoticeLineCountsDownToTheNextRelease()
         Dim folder = ProgramFolder()
         WriteLines(folder, NoticeCountryFile, "経済指標通知国（通貨コード）,重要度", "USD,2")
-        WriteLines(folder, CalendarFile, "経済指標発表日", Format(Now.AddMinutes(40), "yyyy/MM/dd,HH:mm:00") & ",2,USD,四十分後の指標")
+        LayCalendar(Format(Now.AddMinutes(40), "yyyy/MM/dd,HH:mm") & ",2,USD,米国,四十分後の指標")
 
         Using form As New EconomicInd
             form.Show()
