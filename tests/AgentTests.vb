@@ -12,7 +12,7 @@ Public Class AgentTests
         File.WriteAllText(Directory.CreateDirectory(Path.Combine(Environment.CurrentDirectory, "C:/Windows/Msagent")).FullName & "/Agentsvr.exe", "")
         File.WriteAllText(character, "")
         ProgramSettings()("agentcharctor") = ""
-        LayCalendar(Format(Now.AddDays(1), "yyyy/MM/dd") & ",09:00,2,USD,米国,明日の指標")
+        LayCalendar(Today.AddDays(1).AddHours(9), "USD", "米国", "明日の指標")
         Console.SetOut(requests)
         Dim form As New EconomicInd
         form.Show()
@@ -66,7 +66,7 @@ Public Class AgentTests
 
     <Fact>
     Public Sub KitchenTimerAlarmShowsStopAndAClickOnItTurnsBackToSearch()
-        LayCalendar(Format(Now.AddDays(1), "yyyy/MM/dd") & ",09:00,2,USD,米国,明日の指標")
+        LayCalendar(Today.AddDays(1).AddHours(9), "USD", "米国", "明日の指標")
         Using form As New EconomicInd
             form.Show()
             Dim button = CType(form.Controls("Agent_Command"), Windows.Forms.Button)

@@ -68,13 +68,12 @@ Friend Module FormAccess
     End Sub
 
     ''' <summary>
-    ''' Writes these events (as ServeCalendar takes them, times before 24:00) to the calendar in the
-    ''' program's folder, and serves them for the start's download on the first of a month.
+    ''' Writes one release of importance 2 to the calendar in the program's folder, and serves it
+    ''' for the start's download on the first of a month.
     ''' </summary>
-    Public Sub LayCalendar(ParamArray events() As String)
-        ServeCalendar(events)
-        WriteLines(ProgramFolder(), CalendarFile, {"経済指標発表日,経済指標発表時刻"}.Concat(
-                   events.Select(Function(line) Text.RegularExpressions.Regex.Replace(line, "^([^,]*,[^,]*)(,[^,]*,[^,]*),[^,]*(,[^,]*).*$", "$1:00$2$3"))).ToArray())
+    Public Sub LayCalendar(release As Date, currency As String, country As String, name As String)
+        ServeCalendar(Format(release, "yyyy/MM/dd,HH:mm") & ",2," & currency & "," & country & "," & name)
+        WriteLines(ProgramFolder(), CalendarFile, "経済指標発表日,経済指標発表時刻", Format(release, "yyyy/MM/dd,HH:mm:00") & ",2," & currency & "," & name)
     End Sub
 
     Public Function ReadLines(folder As String, name As String) As String()

@@ -60,7 +60,7 @@ Public Class StartTests
     Public Sub TheNoticeLineCountsDownToTheNextRelease()
         Dim folder = ProgramFolder()
         WriteLines(folder, NoticeCountryFile, "経済指標通知国（通貨コード）,重要度", "USD,2")
-        LayCalendar(Format(Now.AddMinutes(40), "yyyy/MM/dd,HH:mm") & ",2,USD,米国,四十分後の指標")
+        LayCalendar(Now.AddMinutes(40), "USD", "米国", "四十分後の指標")
 
         Using form As New EconomicInd
             form.Show()
