@@ -39,7 +39,7 @@ Partial Public Class EconomicInd
         KitchenTimer = CDate("00:00:00")
 
         'ＫＴＥＣ報告書およびログファイル格納場所設定
-        TOKEN(apppath, "\", tokens, count)
+        TOKEN(apppath, IO.Path.DirectorySeparatorChar, tokens, count)
         ktecpath = ""
         ' Rebuilds the application path without its last folder, so KTEC is a sibling of the
         ' program folder. For example, C:\Tools\App gives C:\Tools\KTEC\.

@@ -328,7 +328,7 @@ Partial Public Class EconomicInd
         End If
 
         '弊社だけ通知する（試供品用）「日銀」
-        For j = 1 To i
+        For j = 1 To noticecount
             token(noticevoice(j), "日銀", item, itempoint)
             If itempoint > 1 Then
                 administratorpassflg = True

@@ -502,10 +502,10 @@ Partial Public Class EconomicInd
 
             '///フォルダー名とファイル名を取得
             Call token(AgentFullPath, IO.Path.DirectorySeparatorChar, data1, wdt)
-            '///フォルダー名+\の文字列を生成
+            '///フォルダー名+区切り文字の文字列を生成
             basepath = ""
             For i = 1 To wdt - 1
-                basepath = basepath & data1(i) & "\"
+                basepath = basepath & data1(i) & IO.Path.DirectorySeparatorChar
             Next i
 
             OpenFileDialog1.InitialDirectory = basepath
@@ -568,10 +568,10 @@ Partial Public Class EconomicInd
 
         '///フォルダー名とファイル名を取得
         Call token(AgentFullPath, IO.Path.DirectorySeparatorChar, data1, wdt)
-        '///フォルダー名+\の文字列を生成
+        '///フォルダー名+区切り文字の文字列を生成
         basepath = ""
         For i = 1 To wdt - 1
-            basepath = basepath & data1(i) & "\"
+            basepath = basepath & data1(i) & IO.Path.DirectorySeparatorChar
         Next i
 
         OpenFileDialog1.InitialDirectory = basepath
