@@ -68,12 +68,61 @@ Friend Module FormAccess
     End Sub
 
     ''' <summary>
-    ''' Writes one release of importance 2 to the calendar in the program's folder, and serves it
-    ''' for the start's download on the first of a month.
+    ''' Writes one release of importance 2 and the daily (2000/01/01) lines to the calendar in the
+    ''' program's folder, and serves the release for the start's download on the first of a month
+    ''' (which keeps the daily lines).
     ''' </summary>
-    Public Sub LayCalendar(release As Date, currency As String, country As String, name As String)
+    Public Sub LayCalendar(release As Date, currency As String, country As String, name As String, ParamArray dailyLines() As String)
         ServeCalendar(Format(release, "yyyy/MM/dd,HH:mm") & ",2," & currency & "," & country & "," & name)
-        WriteLines(ProgramFolder(), CalendarFile, "経済指標発表日,経済指標発表時刻", Format(release, "yyyy/MM/dd,HH:mm:00") & ",2," & currency & "," & name)
+        WriteLines(ProgramFolder(), CalendarFile, {"経済指標発表日,経済指標発表時刻", Format(release, "yyyy/MM/dd,HH:mm:00") & ",2," & currency & "," & name}.Concat(dailyLines).ToArray())
+    End Sub
+
+    ''' <summary>The start of the current minute; with less than ten seconds of it left, of the next.</summary>
+    Public Function ThisMinute() As Date
+        Do While Now.Second >= 50
+            Threading.Thread.Sleep(100)
+        Loop
+        Return Today.AddMinutes(Math.Floor(Now.TimeOfDay.TotalMinutes))
+    End Function
+
+    ''' <summary>
+    ''' Ticks the forms, as Timer1 does, through the whole of the next second that is a multiple of
+    ''' ten: the only seconds in which a stage announces.
+    ''' </summary>
+    Public Sub TickThroughAnnouncingSecond(ParamArray forms() As EconomicInd)
+        Do While Now.Second Mod 10 = 0
+            Threading.Thread.Sleep(50)
+        Loop
+        Do Until Now.Second Mod 10 = 0
+            Threading.Thread.Sleep(50)
+        Loop
+        Do While Now.Second Mod 10 = 0
+            For Each form In forms
+                CallMember(form, "Timer1_Tick", form, EventArgs.Empty)
+            Next
+            Threading.Thread.Sleep(100)
+        Loop
+    End Sub
+
+    ''' <summary>
+    ''' Holds Shift+Ctrl and right-clicks the middle of the control through the X server, as a user
+    ''' does.
+    ''' </summary>
+    Public Sub ShiftCtrlRightClick(target As Windows.Forms.Control)
+        Dim middle = target.PointToScreen(New Drawing.Point(target.Width \ 2, target.Height \ 2))
+        For Each action In {"mousemove " & middle.X & " " & middle.Y, "keydown ctrl+shift", "click 3", "keyup ctrl+shift"}
+            XdoTool(action)
+        Next
+    End Sub
+
+    ''' <summary>Runs one xdotool step, then lets the forms handle its events.</summary>
+    Private Sub XdoTool(command As String)
+        Diagnostics.Process.Start("xdotool", command).WaitForExit()
+        Dim handled = Now.AddSeconds(0.3)
+        Do While Now < handled
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
     End Sub
 
     Public Function ReadLines(folder As String, name As String) As String()
