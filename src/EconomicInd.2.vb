@@ -340,7 +340,7 @@ Partial Public Class EconomicInd
                                 My.Computer.Audio.Play(apppath & "\Voice\" & VoiceFileName & "の発表時刻０分前です。.wav", AudioPlayMode.Background)
                             End If
                         Else
-                            My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１分前です, AudioPlayMode.Background)
+                            My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻０分前です, AudioPlayMode.Background)
                         End If
                         If wavplaycount >= CInt(Notice_Numbrer.Text) And (wavplaycountx = 0 Or wavplaycountx >= 2) Then
                             wavplay = True

@@ -135,7 +135,8 @@ Partial Public Class EconomicInd
 
 
             strEconomicDate = spacealldel(mmRegResult.Groups("EconomicDate").Value)
-            strEconomicDate = fncFromHtmlToText(strEconomicDate)
+            ' The page gives dates without a year, so the year comes from yyyyMM.
+            strEconomicDate = Mid(yyyyMM, 1, 4) & "/" & fncFromHtmlToText(strEconomicDate)
             strEconomicTime = spacealldel(mmRegResult.Groups("EconomicTime").Value)
             strEconomicTime = fncFromHtmlToText(strEconomicTime)
             EconomicInd_Module1.token(strEconomicTime, ":", token, tokencount)
@@ -143,7 +144,7 @@ Partial Public Class EconomicInd
             If IsDate(strEconomicDate) And IsNumeric(token(1)) Then
                 If CDbl(token(1)) >= 24 Then
                     EconomicDate = CDate(strEconomicDate)
-                    strEconomicDate = Format(EconomicDate.AddDays(+1), "MM/dd")
+                    strEconomicDate = Format(EconomicDate.AddDays(+1), "yyyy/MM/dd")
                     strEconomicTime = CDbl(token(1)) - 24 & ":" & token(2)
                 End If
             End If
@@ -159,8 +160,7 @@ Partial Public Class EconomicInd
             strImportance = spacealldel(mmRegResult.Groups("importance").Value)
             strImportance = Mid(fncFromHtmlToText(strImportance), 1, 1)
             If IsDate(strEconomicDate) And IsDate(strEconomicTime) And strCountry <> "" And IsNumeric(strImportance) Then
-                ' The page gives dates without a year, so the year comes from yyyyMM.
-                xxx = Mid(yyyyMM, 1, 4) & "/" & Format(CDate(strEconomicDate), "MM/dd") & "," _
+                xxx = Format(CDate(strEconomicDate), "yyyy/MM/dd") & "," _
                     & Format(CDate(strEconomicTime), "HH:mm:ss") & "," _
                     & strImportance & "," _
                     & strCountry & "," _

@@ -95,12 +95,12 @@ Partial Public Class EconomicInd
             SameBeforeStatusidCount = 0
         End If
 
+        Dim objhttpRes As HttpWebResponse = Nothing
         Try
             'strURIに対して要求を行うHttpWebRequest作成
             'WebRequestは抽象クラスのため、Createで作成する。
             'Createの戻り値をHttpWebRequestにキャストする
             Dim objhttpReq As HttpWebRequest
-            Dim objhttpRes As HttpWebResponse
             objhttpReq = CType(WebRequest.Create(strURI), HttpWebRequest)
 
             With objhttpReq
@@ -137,7 +137,6 @@ Partial Public Class EconomicInd
             ' An encoding name that GetEncoding does not know throws here. That exception lands in
             ' the general Catch, and its text becomes the result.
             ObjWebResponse = (New StreamReader(resStream, System.Text.Encoding.GetEncoding(char_enc))).ReadToEnd()
-            objhttpRes.Close()
 
         Catch webexcp As WebException
             GetPostError = "  " & "GetPostカウント:" & Format(GetPostoHttpCount, "0000000") & vbCrLf & _
@@ -163,6 +162,9 @@ Partial Public Class EconomicInd
                                                 "  " & "Excp:Source - " & excp.Source & vbCrLf & _
                                                 "  " & "Excp:StackTrace - " & excp.StackTrace & vbCrLf & _
                                                 "  " & "Excp:TargetSite - " & excp.TargetSite.ToString
+        Finally
+            ' Closed whether or not the body could be read, so a failure does not hold the connection.
+            If objhttpRes IsNot Nothing Then objhttpRes.Close()
         End Try
 
         BeforeStatusid = statusid
@@ -211,7 +213,7 @@ Partial Public Class EconomicInd
             ' Spaces are removed and the case is raised before comparing, so "windows-31j" and
             ' "Windows-31J" are both mapped to Shift_JIS.
             Select Case UCase(spacealldel(ret))
-                Case "WINDOWS-31J", "ISO-2022-CN "
+                Case "WINDOWS-31J", "ISO-2022-CN"
                     ret = "Shift_JIS"
                 Case "ENC50229"
                     ret = "Shift_JIS"
@@ -229,7 +231,7 @@ Partial Public Class EconomicInd
             If m.Success Then
                 ret = m.Groups("Encoding").Value
                 Select Case UCase(spacealldel(ret))
-                    Case "WINDOWS-31J", "ISO-2022-CN "
+                    Case "WINDOWS-31J", "ISO-2022-CN"
                         ret = "Shift_JIS"
                     Case "ENC50229"
                         ret = "Shift_JIS"
@@ -608,8 +610,8 @@ Partial Public Class EconomicInd
         Dim data2 As Integer
         Dim tmppath As String
 
-        ' Cleared first, so a missing file or a non-acs extension leaves the agent disabled. The
-        ' flag is set only after Load returns.
+        ' Cleared first, so a missing file, a non-acs extension or a failed Load leaves the agent
+        ' disabled. The flag is set only after Load returns.
         Economicagentload = False
         tmppath = AgentFullPath
         If tmppath <> "" And Dir(tmppath) <> "" Then                                                        '///接続ファイル名が存在するならば
@@ -617,8 +619,11 @@ Partial Public Class EconomicInd
             ' Only the text after the last "." is compared, and it must be "acs" or "ACS" exactly.
             ' "Acs" is rejected.
             If data1(data2) = "acs" Or data1(data2) = "ACS" Then         '///拡張子で判断(acs)
-                Economic_Agent.Characters.Load("Agentid", tmppath)
-                Economicagentload = True                                                                        '///aganet
+                Try
+                    Economic_Agent.Characters.Load("Agentid", tmppath)
+                    Economicagentload = True                                                                        '///aganet
+                Catch
+                End Try
             End If
         End If
     End Sub

@@ -40,6 +40,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend ReadOnly Property 重要な経済指標の発表時刻０分前です() As Global.System.IO.UnmanagedMemoryStream
+            Get
+                Return ResourceManager.GetStream("重要な経済指標の発表時刻０分前です")
+            End Get
+        End Property
+
         Friend ReadOnly Property キッチンタイマーアラーム() As Global.System.IO.UnmanagedMemoryStream
             Get
                 Return ResourceManager.GetStream("キッチンタイマーアラーム")
