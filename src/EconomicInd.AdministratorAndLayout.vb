@@ -45,18 +45,18 @@ Partial Public Class EconomicInd
     End Sub
 
     Private Sub Notice_Text_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Notice_Text.DoubleClick
-        Dim NowNoitceDate As Date
+        Dim NowNoticeDate As Date
         If noticecount <> 0 Or noticecount2 <> 0 Then
             If MsgBox("「" & NowVoice & "」の通知を抑止しますか？", vbYesNo + vbInformation, "EconomicInd") = MsgBoxResult.Yes Then
                 If noticecount <> 0 Then
                     For i As Integer = 1 To noticecount
                         If noticevoice(i) = NowVoice Then
                             noticeskip(i) = True
-                            NowNoitceDate = noticedate(i)
+                            NowNoticeDate = noticedate(i)
                         End If
                     Next
                     For i As Integer = 1 To noticecount
-                        If noticedate(i) = NowNoitceDate Then
+                        If noticedate(i) = NowNoticeDate Then
                             noticeskip(i) = True
                         End If
                     Next
@@ -65,11 +65,11 @@ Partial Public Class EconomicInd
                     For i As Integer = 1 To noticecount2
                         If noticevoice2(i) = NowVoice Then
                             noticeskip2(i) = True
-                            NowNoitceDate = noticedate2(i)
+                            NowNoticeDate = noticedate2(i)
                         End If
                     Next
                     For i As Integer = 1 To noticecount2
-                        If noticedate2(i) = NowNoitceDate Then
+                        If noticedate2(i) = NowNoticeDate Then
                             noticeskip2(i) = True
                         End If
                     Next

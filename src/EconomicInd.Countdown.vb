@@ -2,18 +2,18 @@ Partial Public Class EconomicInd
     Inherits System.Windows.Forms.Form
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        Dim FileSystem As New System.IO.FileInfo("filename")
-        Dim os5 As String
-        Dim lastdate2 As String = Nothing
+        Dim VoiceFile As System.IO.FileInfo
+        Dim samenoticestr As String
+        Dim validcalendar As String = Nothing
         Dim nfile As String = Nothing
         Dim i, j As Integer
         Dim dtx, dty As DateTime
         Dim VoiceFileName As String
         Dim GetVoiceStr As String
-        Dim Guildeating As Boolean
+        Dim noticeended As Boolean
         Dim noticestr As String
         Dim noticestr2 As String
-        Dim writelog As Boolean
+        Dim reminderselected As Boolean
         Dim Nfn As Integer
         Dim nOutPutdata As String
         Dim Filesiz As Long
@@ -24,11 +24,11 @@ Partial Public Class EconomicInd
         ' selects.
         NowVoice = ""
         NowVoice2Switch = False
-        Guildeating = False
+        noticeended = False
         dtx = Nothing
         noticestr = ""
         noticestr2 = ""
-        writelog = False
+        reminderselected = False
         GetVoiceStr = ""
         ' note is read before any update, so each "note <>" check compares against the text at the
         ' start of the tick. Notice_Text is rewritten only when the message changes.
@@ -40,9 +40,9 @@ Partial Public Class EconomicInd
             ' This runs only at hh:00:00 and only when the calendar file exists. If the file was
             ' last written before today, EconomicInd_Date(0) refreshes it. A tick that misses
             ' second 00 skips that hour.
-            lastdate2 = apppath & "\有効経済指標発表カレンダー.txt"
-            If System.IO.File.Exists(lastdate2) Then
-                If System.IO.File.GetLastWriteTime(lastdate2).Date <> Today Then
+            validcalendar = apppath & "\有効経済指標発表カレンダー.txt"
+            If System.IO.File.Exists(validcalendar) Then
+                If System.IO.File.GetLastWriteTime(validcalendar).Date <> Today Then
                     EconomicInd_Date(0)
                 End If
             End If
@@ -52,7 +52,7 @@ Partial Public Class EconomicInd
         If noticecount = 0 Then
             ' An empty indicator list counts as finished. The reminder section then chooses the
             ' "none" message because noticecount is 0.
-            Guildeating = True
+            noticeended = True
             ' administratorpasscheck gates the Agent_Text tooltip here and the analysis log below.
             If administratorpasscheck Then
                 ToolTip1.SetToolTip(Agent_Text, "重要な経済指標の発表は終了しました。")
@@ -91,7 +91,7 @@ Partial Public Class EconomicInd
                         Exit For
                     Else
                         If noticedate(i) = noticedate(i + 1) Then
-                            os5 = "「 " & noticevoice(i) & "  国：" & fnccountry(noticecountry(i)) & "  重要度：" & noticeimportance(i) & " （ " & Format(dtx, "yyyy/MM/dd HH:mm:ss") & " ）」"
+                            samenoticestr = "「 " & noticevoice(i) & "  国：" & fnccountry(noticecountry(i)) & "  重要度：" & noticeimportance(i) & " （ " & Format(dtx, "yyyy/MM/dd HH:mm:ss") & " ）」"
                             ' This collects the run of entries that share dtx; stopping at
                             ' noticecount - 1 keeps j + 1 in range. VoiceFileName and NowVoice end
                             ' up holding the run's last entry, while GetVoiceStr keeps the first
@@ -102,10 +102,10 @@ Partial Public Class EconomicInd
                                 Else
                                     VoiceFileName = noticevoice(j + 1)
                                     NowVoice = VoiceFileName
-                                    os5 = os5 & vbCrLf & "「 " & noticevoice(j + 1) & "  国：" & fnccountry(noticecountry(j + 1)) & "  重要度：" & noticeimportance(j + 1) & " （ " & Format(dtx, "yyyy/MM/dd HH:mm:ss") & " ）」"
+                                    samenoticestr = samenoticestr & vbCrLf & "「 " & noticevoice(j + 1) & "  国：" & fnccountry(noticecountry(j + 1)) & "  重要度：" & noticeimportance(j + 1) & " （ " & Format(dtx, "yyyy/MM/dd HH:mm:ss") & " ）」"
                                 End If
                             Next j
-                            noticestr = "次に発表される重要な経済指標は" & vbCrLf & os5 & vbCrLf & "です。"
+                            noticestr = "次に発表される重要な経済指標は" & vbCrLf & samenoticestr & vbCrLf & "です。"
                             Exit For
                         Else
                             If noticedate(i) <> noticedate(i + 1) Then
@@ -131,7 +131,7 @@ Partial Public Class EconomicInd
             ' Comparing a DateTime with Nothing tests for its default value, so this means no
             ' entry qualified because all are past or skipped.
             If dtx = Nothing Then
-                Guildeating = True
+                noticeended = True
                 If administratorpasscheck Then
                     ToolTip1.SetToolTip(Agent_Text, "重要な経済指標の発表は終了しました。")
                     ClipToolTip1Alldata = "重要な経済指標の発表は終了しました。"
@@ -405,7 +405,7 @@ Partial Public Class EconomicInd
         ' the two lists.
         selectnotice2 = False
         If noticecount2 = 0 Then
-            If Guildeating = True Then
+            If noticeended = True Then
                 If noticecount = 0 Then
                     If note <> "重要な経済指標の発表はありません。" Then
                         Notice_Text.Text = "重要な経済指標の発表はありません。"
@@ -450,17 +450,17 @@ Partial Public Class EconomicInd
                             BodyOnly = False
                         End If
                         ToolTip1.SetToolTip(Notice_Text, "次に通知される内容は「 " & VoiceFileName & " （ " & Format(dty, "yyyy/MM/dd HH:mm:ss") & " ） 」です。")
-                        writelog = True
+                        reminderselected = True
                         Exit For
                     Else
                         Exit For
                     End If
                 End If
             Next i
-            ' writelog False means no reminder took the tooltip, so the indicator messages are
-            ' shown as in the empty-list case.
-            If writelog = False Then
-                If Guildeating = True Then
+            ' reminderselected False means no reminder took the tooltip, so the indicator
+            ' messages are shown as in the empty-list case.
+            If reminderselected = False Then
+                If noticeended = True Then
                     If noticecount = 0 Then
                         If note <> "重要な経済指標の発表はありません。" Then
                             Notice_Text.Text = "重要な経済指標の発表はありません。"
@@ -646,8 +646,8 @@ Partial Public Class EconomicInd
                     If CInt(Format(Now, "ss")) Mod 10 = 0 Then
                         wavplaycount2 = wavplaycount2 + 1
                         If ThreadSwitch And BodyOnly And Dir(apppath & "\Voice\" & VoiceFileName & ".wav") <> "" Then
-                            FileSystem = New System.IO.FileInfo(apppath & "\Voice\" & VoiceFileName & ".wav")
-                            Filesiz = FileSystem.Length
+                            VoiceFile = New System.IO.FileInfo(apppath & "\Voice\" & VoiceFileName & ".wav")
+                            Filesiz = VoiceFile.Length
                             ' A file over 1,000,000 bytes is played directly on the first counted
                             ' tick, and Agent_Command gets a red stop label. This play does not
                             ' raise wavplaycountx2. With Notice_Numbrer 3 or less the stage ends
