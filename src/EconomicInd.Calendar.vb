@@ -9,7 +9,7 @@ Partial Public Class EconomicInd
     ''' to getdata as "yyyy/MM/dd,HH:mm:ss,importance,country,name".
     ''' </summary>
     Private Sub SetEconomicInd(ByVal yyyyMM As String)
-        Dim xxx As String
+        Dim line_data As String
         Dim token(10) As String
         Dim tokencount As Integer
         Dim strEconomicDate As String
@@ -78,7 +78,7 @@ Partial Public Class EconomicInd
             ' Rows without a parseable date and time, a country or a numeric importance are
             ' dropped without notice.
             If IsDate(strEconomicDate) And IsDate(strEconomicTime) And strCountry <> "" And IsNumeric(strImportance) Then
-                xxx = Format(CDate(strEconomicDate), "yyyy/MM/dd") & "," _
+                line_data = Format(CDate(strEconomicDate), "yyyy/MM/dd") & "," _
                     & Format(CDate(strEconomicTime), "HH:mm:ss") & "," _
                     & strImportance & "," _
                     & strCountry & "," _
@@ -86,7 +86,7 @@ Partial Public Class EconomicInd
                 ' getdata is filled from index 1; slot 0 stays empty and is never written.
                 getdatacount = getdatacount + 1
                 ReDim Preserve getdata(getdatacount)
-                getdata(getdatacount) = xxx
+                getdata(getdatacount) = line_data
             End If
             mmRegResult = mmRegResult.NextMatch()
         Loop
@@ -99,7 +99,7 @@ Partial Public Class EconomicInd
     ''' month for the query.
     ''' </summary>
     Private Sub SetEconomicInd2(ByVal yyyyMM As String)
-        Dim xxx As String
+        Dim line_data As String
         Dim token(10) As String
         Dim tokencount As Integer
         Dim strEconomicDate As String
@@ -160,14 +160,14 @@ Partial Public Class EconomicInd
             strImportance = spacealldel(mmRegResult.Groups("importance").Value)
             strImportance = Mid(fncFromHtmlToText(strImportance), 1, 1)
             If IsDate(strEconomicDate) And IsDate(strEconomicTime) And strCountry <> "" And IsNumeric(strImportance) Then
-                xxx = Format(CDate(strEconomicDate), "yyyy/MM/dd") & "," _
+                line_data = Format(CDate(strEconomicDate), "yyyy/MM/dd") & "," _
                     & Format(CDate(strEconomicTime), "HH:mm:ss") & "," _
                     & strImportance & "," _
                     & strCountry & "," _
                     & strName
                 getdatacount = getdatacount + 1
                 ReDim Preserve getdata(getdatacount)
-                getdata(getdatacount) = xxx
+                getdata(getdatacount) = line_data
             End If
             mmRegResult = mmRegResult.NextMatch()
         Loop
@@ -183,7 +183,7 @@ Partial Public Class EconomicInd
         Dim tokencount As Integer
         Dim strFile As String
         Dim iFileNo As Integer
-        Dim xxx As String
+        Dim line_data As String
 
         strFile = apppath & "\経済指標発表カレンダー.txt"
         ' The count restarts at zero, so the list holds only what this file contributes.
@@ -193,8 +193,8 @@ Partial Public Class EconomicInd
             strFile = apppath & "\経済指標発表カレンダー.txt"
             FileOpen(iFileNo, strFile, OpenMode.Input, OpenAccess.Read)
             Do While Not EOF(iFileNo)  ' 読み込み位置がファイル末尾に達するまで繰り返します。
-                xxx = LineInput(iFileNo)    ' 1行を読み込んでリストに追加
-                EconomicInd_Module1.token(xxx, ",", token, tokencount)
+                line_data = LineInput(iFileNo)    ' 1行を読み込んでリストに追加
+                EconomicInd_Module1.token(line_data, ",", token, tokencount)
                 ' Daily entries and today's ORG, BODY and WAIT entries are left out because
                 ' PrintEconomicInd reads them from the file again; keeping them here would write
                 ' them twice.
@@ -203,7 +203,7 @@ Partial Public Class EconomicInd
                         Not ((token(4) = "ORG" Or token(4) = "BODY" Or token(4) = "WAIT") And token(1) = Format(Now, "yyyy/MM/dd")) Then
                     getdatacount = getdatacount + 1
                     ReDim Preserve getdata(getdatacount)
-                    getdata(getdatacount) = xxx
+                    getdata(getdatacount) = line_data
                 End If
             Loop
             FileClose(iFileNo)
@@ -221,7 +221,7 @@ Partial Public Class EconomicInd
     Private Sub PrintEconomicInd()
         Dim strFile As String
         Dim iFileNo As Integer
-        Dim xxx As String
+        Dim line_data As String
         Dim token(10) As String
         Dim tokencount As Integer
         Dim orgdata() As String = Nothing
@@ -241,8 +241,8 @@ Partial Public Class EconomicInd
             strFile = apppath & "\経済指標発表カレンダー.txt"
             FileOpen(iFileNo, strFile, OpenMode.Input, OpenAccess.Read)
             Do While Not EOF(iFileNo)  ' 読み込み位置がファイル末尾に達するまで繰り返します。
-                xxx = LineInput(iFileNo)    ' 1行を読み込んでリストに追加
-                EconomicInd_Module1.token(xxx, ",", token, tokencount)
+                line_data = LineInput(iFileNo)    ' 1行を読み込んでリストに追加
+                EconomicInd_Module1.token(line_data, ",", token, tokencount)
                 ' And binds tighter than Or, so a line is taken if it is daily (2000/01/01), or if
                 ' it is dated today and tagged ORG, BODY or WAIT.
                 If token(1) = "2000/01/01" Or
@@ -259,21 +259,21 @@ Partial Public Class EconomicInd
                                     Or token(1) = Format(Now, "yyyy/MM/dd") And token(4) = "WAIT" Then
                         For i = 1 To tokencount
                             If i = 1 Then
-                                xxx = "2000/01/01"
+                                line_data = "2000/01/01"
                             ElseIf i = 4 Then
                                 If token(i) = "ORG" Then
-                                    xxx = xxx & "," & "ORGORG"
+                                    line_data = line_data & "," & "ORGORG"
                                 ElseIf token(i) = "BODY" Then
-                                    xxx = xxx & "," & "BODYBODY"
+                                    line_data = line_data & "," & "BODYBODY"
                                 Else
-                                    xxx = xxx & "," & "WAITWAIT"
+                                    line_data = line_data & "," & "WAITWAIT"
                                 End If
                             Else
-                                xxx = xxx & "," & token(i)
+                                line_data = line_data & "," & token(i)
                             End If
                         Next i
                     End If
-                    orgdata(getdatacount2) = xxx
+                    orgdata(getdatacount2) = line_data
                 End If
             Loop
             FileClose(iFileNo)
@@ -310,40 +310,40 @@ Partial Public Class EconomicInd
         FileOpen(iFileNo, strFile, OpenMode.Output, OpenAccess.Write)
         ' These header lines explain the columns to the user. They do not start with a date, so
         ' they are skipped when the file is read back.
-        xxx = "経済指標発表日,経済指標発表時刻,重要度,経済指標通知国（通貨コード）,主要経済指標等（音声データの内容）,個別通知時刻（何分前に通知するか）,通知曜日,第何曜日,有効月"
-        PrintLine(iFileNo, xxx)
-        xxx = "経済指標通知国（通貨コード）がORGである場合、音声データの内容をAgentキャラクタで通知することができます。"
-        PrintLine(iFileNo, xxx)
-        xxx = "経済指標通知国（通貨コード）がBODYである場合、音声データの内容のみを通知し、時刻を通知しないようにすることができます。"
-        PrintLine(iFileNo, xxx)
-        xxx = "経済指標通知国（通貨コード）がORGまたはBODYであり、かつ、日付が2000/01/01の場合、毎日、音声データの内容を通知することができます。"
-        PrintLine(iFileNo, xxx)
-        xxx = "個別通知時刻（何分前に通知するか）が指定されてい場合、その時刻に通知します。３０分前と１分前に通知したい場合、３１を指定します。（３１分前に通知するのではありません。）"
-        PrintLine(iFileNo, xxx)
-        xxx = "個別通知時刻（何分前に通知するか）に０を指定した場合、その時刻丁度に通知します。１００を加えた場合、停止操作をするまで通知処理を継続します。"
-        PrintLine(iFileNo, xxx)
-        xxx = "通知曜日が指定されてい場合、その曜日のみ通知対象になります。 曜日に対応する数字を指定します。（1:日曜、2:月曜、3:火曜、4:水曜、5:木曜、6:金曜、7:土曜、21:月曜～金曜、22:土曜、日曜 23の場合、火曜～土曜）"
-        PrintLine(iFileNo, xxx)
-        xxx = "第何曜日が指定されてい場合、その週のみ通知対象になります。その月の第何曜日に対応する数字を指定します。（第二火曜の場合、７桁目を3、８桁目を2にします）"
-        PrintLine(iFileNo, xxx)
-        xxx = "有効月が指定されてい場合、その月のみ通知対象になります。有効月に２１～２６が指定されている場合、下一桁の倍数の月が通知対象月になります。"
-        PrintLine(iFileNo, xxx)
-        xxx = "有効月に２３が指定されてい場合、３月、６月、９月、１２月が通知対象月になります。"
-        PrintLine(iFileNo, xxx)
+        line_data = "経済指標発表日,経済指標発表時刻,重要度,経済指標通知国（通貨コード）,主要経済指標等（音声データの内容）,個別通知時刻（何分前に通知するか）,通知曜日,第何曜日,有効月"
+        PrintLine(iFileNo, line_data)
+        line_data = "経済指標通知国（通貨コード）がORGである場合、音声データの内容をAgentキャラクタで通知することができます。"
+        PrintLine(iFileNo, line_data)
+        line_data = "経済指標通知国（通貨コード）がBODYである場合、音声データの内容のみを通知し、時刻を通知しないようにすることができます。"
+        PrintLine(iFileNo, line_data)
+        line_data = "経済指標通知国（通貨コード）がORGまたはBODYであり、かつ、日付が2000/01/01の場合、毎日、音声データの内容を通知することができます。"
+        PrintLine(iFileNo, line_data)
+        line_data = "個別通知時刻（何分前に通知するか）が指定されてい場合、その時刻に通知します。３０分前と１分前に通知したい場合、３１を指定します。（３１分前に通知するのではありません。）"
+        PrintLine(iFileNo, line_data)
+        line_data = "個別通知時刻（何分前に通知するか）に０を指定した場合、その時刻丁度に通知します。１００を加えた場合、停止操作をするまで通知処理を継続します。"
+        PrintLine(iFileNo, line_data)
+        line_data = "通知曜日が指定されてい場合、その曜日のみ通知対象になります。 曜日に対応する数字を指定します。（1:日曜、2:月曜、3:火曜、4:水曜、5:木曜、6:金曜、7:土曜、21:月曜～金曜、22:土曜、日曜 23の場合、火曜～土曜）"
+        PrintLine(iFileNo, line_data)
+        line_data = "第何曜日が指定されてい場合、その週のみ通知対象になります。その月の第何曜日に対応する数字を指定します。（第二火曜の場合、７桁目を3、８桁目を2にします）"
+        PrintLine(iFileNo, line_data)
+        line_data = "有効月が指定されてい場合、その月のみ通知対象になります。有効月に２１～２６が指定されている場合、下一桁の倍数の月が通知対象月になります。"
+        PrintLine(iFileNo, line_data)
+        line_data = "有効月に２３が指定されてい場合、３月、６月、９月、１２月が通知対象月になります。"
+        PrintLine(iFileNo, line_data)
 
 
         For i = 1 To getdatacount2
-            xxx = orgdata(i)
-            If xxx <> "" Then
-                PrintLine(iFileNo, xxx)
+            line_data = orgdata(i)
+            If line_data <> "" Then
+                PrintLine(iFileNo, line_data)
             End If
         Next i
 
         ' Empty items are skipped, so the unused slot is never written.
         For i = 0 To getdatacount
-            xxx = getdata(i)
-            If xxx <> "" Then
-                PrintLine(iFileNo, xxx)
+            line_data = getdata(i)
+            If line_data <> "" Then
+                PrintLine(iFileNo, line_data)
             End If
         Next i
         FileClose(iFileNo)
