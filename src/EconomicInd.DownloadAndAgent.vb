@@ -255,8 +255,8 @@ Partial Public Class EconomicInd
         key(3) = "Shift_JIS"
         key(4) = "EUC-JP"
         Encodings = key
-        Dim Compare2 As Integer = 0
-        Dim Compare2Key As Integer = 0
+        Dim bestcompare As Integer = 0
+        Dim bestindex As Integer = 0
 
         ' Encodings and key are the same array, so these lines replace the values set above. The
         ' final order is the trial order.
@@ -276,17 +276,17 @@ Partial Public Class EconomicInd
             ' Keeps the encoding whose decode-and-encode round trip matches the longest prefix of
             ' the data. Strict > means a tie keeps the earlier entry. If every score is 0,
             ' Encodings(0) is returned.
-            If compare > Compare2 Then
-                Compare2 = compare
-                Compare2Key = i
+            If compare > bestcompare Then
+                bestcompare = compare
+                bestindex = i
             End If
         Next
-        Return Encodings(Compare2Key)
+        Return Encodings(bestindex)
     End Function
 
     Private Function fncWebCompareData(ByVal b1 As Byte(), ByVal b2 As Byte()) As Integer
-        Dim int As Integer = Math.Min(b1.Length, b2.Length)
-        For i As Integer = 0 To int - 1
+        Dim minlength As Integer = Math.Min(b1.Length, b2.Length)
+        For i As Integer = 0 To minlength - 1
             If b1(i) <> b2(i) Then
                 ' Returns the index of the first differing byte. For example, a mismatch at byte
                 ' 37 scores 37.
@@ -295,32 +295,32 @@ Partial Public Class EconomicInd
         Next
 
         ' Returns the shorter length when every compared byte matches.
-        Return int
+        Return minlength
     End Function
 
     '******************************************
     ' *　全てのスペースを削除する
     '******************************************
-    Private Function spacealldel(ByRef text_Renamed As String) As String
+    Private Function spacealldel(ByRef text As String) As String
 
         Dim data() As String = New String(1000) {}
         Dim i As Integer
         Dim wdt As Integer
-        Dim tmppath As String
+        Dim joined As String
 
         '///空白を削除
-        tmppath = "" : Call token(text_Renamed, " ", data, wdt)
+        joined = "" : Call token(text, " ", data, wdt)
         ' Joining the pieces split at " " removes every half-width space. The next pass does the
         ' same for full-width spaces.
-        For i = 1 To wdt : tmppath = tmppath & data(i) : Next i
+        For i = 1 To wdt : joined = joined & data(i) : Next i
 
         '全角スペースを削除
-        Call token(tmppath, "　", data, wdt)
-        tmppath = ""
+        Call token(joined, "　", data, wdt)
+        joined = ""
         For i = 1 To wdt
-            tmppath = tmppath & data(i)
+            joined = joined & data(i)
         Next i
-        spacealldel = tmppath
+        spacealldel = joined
     End Function
 
     '****************************************************************
@@ -339,8 +339,8 @@ Partial Public Class EconomicInd
         Dim n As Integer       '///loop count
         Dim o As Integer       '///move & token index
         Dim wdt As Integer
-        Dim tmppath As String
-        Dim tmppath2 As String
+        Dim linetext As String
+        Dim piecetext As String
         Dim data(100000) As String
         Dim firstdata(1000) As String
         Dim seconddata(1000) As String
@@ -351,7 +351,7 @@ Partial Public Class EconomicInd
         ' dropped.
         fncFromHtmlToText = "" : Call token(inputdata, vbLf, data, wdt)
         For i = 1 To wdt
-            tmppath = ""
+            linetext = ""
             '///"<"、">"に囲まれた文字を抽出  firstdataにはtoken">"、seconddataにはtoken"<"　
             '///between "<" and ">" tokens
             Call token(data(i), ">", firstdata, j)
@@ -360,20 +360,20 @@ Partial Public Class EconomicInd
                 Call token(firstdata(o), "<", seconddata, k)
                 '///between "&" tokens
                 Call token(fncchardel(spacealldel(seconddata(1)), vbTab), "&", thirddata, l)
-                tmppath2 = ""
+                piecetext = ""
                 For n = 1 To l
                     ' Only a leading "nbsp;" is dropped. Other entity names stay in the output
                     ' without their "&". Example: "1&nbsp;000" gives "1000".
                     If Mid(thirddata(n), 1, 5) = "nbsp;" Then
-                        If Len(thirddata(n)) > 5 Then tmppath2 = tmppath2 & Mid(thirddata(n), 6, Len(thirddata(n)) - 5)
+                        If Len(thirddata(n)) > 5 Then piecetext = piecetext & Mid(thirddata(n), 6, Len(thirddata(n)) - 5)
                     Else
-                        tmppath2 = tmppath2 & thirddata(n)
+                        piecetext = piecetext & thirddata(n)
                     End If
                 Next n
                 '///分割した文字を連結
-                tmppath = tmppath & tmppath2
+                linetext = linetext & piecetext
             Next o
-            If tmppath <> "" Then fncFromHtmlToText = fncFromHtmlToText & tmppath & vbCrLf
+            If linetext <> "" Then fncFromHtmlToText = fncFromHtmlToText & linetext & vbCrLf
         Next i
     End Function
 
@@ -404,13 +404,13 @@ Partial Public Class EconomicInd
     '******************************************
     ' *　全ての指定文字を削除する
     '******************************************
-    Private Function fncchardel(ByRef text_Renamed As String, ByRef char_Renamed As String) As String
+    Private Function fncchardel(ByRef text As String, ByRef delchar As String) As String
         Dim data(1000) As String
         Dim i As Integer
         Dim wdt As Integer
         fncchardel = ""
-        ' Joining the pieces split at char_Renamed removes every occurrence of it.
-        Call token(text_Renamed, char_Renamed, data, wdt)
+        ' Joining the pieces split at delchar removes every occurrence of it.
+        Call token(text, delchar, data, wdt)
         For i = 1 To wdt
             fncchardel = fncchardel & data(i)
         Next i
@@ -423,51 +423,51 @@ Partial Public Class EconomicInd
         '///マウスの右ボタンが押された場合
         If e.Button = Windows.Forms.MouseButtons.Right Then
             If Control.ModifierKeys = (Keys.Control Or Keys.Shift) Then      '///ControlキーとShiftキーが押されている時
-                Dim v As String
-                v = InputBox("取得する経済指標月のＩＤを入力してください。" & vbCrLf & vbCrLf & _
+                Dim monthid As String
+                monthid = InputBox("取得する経済指標月のＩＤを入力してください。" & vbCrLf & vbCrLf & _
                              "例１）0場合、今月(0)のみ" & vbCrLf & _
                              "例２）1の場合、今月(0)、来月(1)" & vbCrLf & _
                              "例３）-2の場合、先々月(-2)、先月(-1)、今月(0)" & vbCrLf & _
                              "例４）999の場合、全区間再取得" & vbCrLf & _
                              "例５）-999の場合、有効経済指標発表再作成" & vbCrLf & _
                              "例６）絶対値が2000以上の場合、野村ネット", "重要経済指標発表通知", "2")
-                If v <> "" And IsNumeric(v) Then
-                    Dim ero As Boolean
-                    Dim flag As Integer
+                If monthid <> "" And IsNumeric(monthid) Then
+                    Dim rangeerror As Boolean
+                    Dim siteid As Integer
                     '////野村ネットダウンロード指定か確認
-                    If CInt(v) >= 2000 Then
-                        flag = 2
-                        v = CStr(CInt(v) - 2000)
-                    ElseIf CInt(v) <= -2000 Then
-                        v = CStr(CInt(v) + 2000)
-                        flag = 2
+                    If CInt(monthid) >= 2000 Then
+                        siteid = 2
+                        monthid = CStr(CInt(monthid) - 2000)
+                    ElseIf CInt(monthid) <= -2000 Then
+                        monthid = CStr(CInt(monthid) + 2000)
+                        siteid = 2
                     Else
-                        flag = 1
+                        siteid = 1
                     End If
-                    ero = False
+                    rangeerror = False
                     ' -999 downloads nothing and only rebuilds through EconomicInd_Date. 999
                     ' downloads every range and skips the range checks.
-                    If CInt(v) <> -999 Then
-                        If CInt(v) = 999 Then
-                            Call GetEconomicInd(CInt(v), flag)
+                    If CInt(monthid) <> -999 Then
+                        If CInt(monthid) = 999 Then
+                            Call GetEconomicInd(CInt(monthid), siteid)
                         Else
-                            ' The allowed ranges are -12 to 2 for flag 1 and -24 to 1 for flag 2.
-                            If (CInt(v) > 2 Or CInt(v) < -12) And flag = 1 Then
+                            ' The allowed ranges are -12 to 2 for site 1 and -24 to 1 for site 2.
+                            If (CInt(monthid) > 2 Or CInt(monthid) < -12) And siteid = 1 Then
                                 MsgBox("指定できる範囲は－１２～２までです。", MsgBoxStyle.Exclamation, "重要経済指標発表通知")
-                                ero = True
-                            ElseIf (CInt(v) > 1 Or CInt(v) < -24) And flag = 2 Then
+                                rangeerror = True
+                            ElseIf (CInt(monthid) > 1 Or CInt(monthid) < -24) And siteid = 2 Then
                                 MsgBox("指定できる範囲は－２４～１までです。", MsgBoxStyle.Exclamation, "重要経済指標発表通知")
-                                ero = True
+                                rangeerror = True
                             Else
-                                Call GetEconomicInd(CInt(v), flag)
+                                Call GetEconomicInd(CInt(monthid), siteid)
                             End If
                         End If
                     End If
-                    If ero = False Then
+                    If rangeerror = False Then
                         ' 999 and negative months pass -1, and months of 0 or more pass 1.
-                        If CInt(v) = 999 Then
+                        If CInt(monthid) = 999 Then
                             Call EconomicInd_Date(-1)
-                        ElseIf CInt(v) >= 0 Then
+                        ElseIf CInt(monthid) >= 0 Then
                             Call EconomicInd_Date(1)
                         Else
                             Call EconomicInd_Date(-1)
@@ -607,7 +607,7 @@ Partial Public Class EconomicInd
     '******************************************
     Private Sub Agent_init()
         Dim data1(100) As String
-        Dim data2 As Integer
+        Dim datacount As Integer
         Dim tmppath As String
 
         ' Cleared first, so a missing file, a non-acs extension or a failed Load leaves the agent
@@ -615,10 +615,10 @@ Partial Public Class EconomicInd
         Economicagentload = False
         tmppath = AgentFullPath
         If tmppath <> "" And Dir(tmppath) <> "" Then                                                        '///接続ファイル名が存在するならば
-            Call token(tmppath, ".", data1, data2)                                                         '例えば、testfile.acsを"."で(フォルダー,ファイル名,"acs")分離
+            Call token(tmppath, ".", data1, datacount)                                                     '例えば、testfile.acsを"."で(フォルダー,ファイル名,"acs")分離
             ' Only the text after the last "." is compared, and it must be "acs" or "ACS" exactly.
             ' "Acs" is rejected.
-            If data1(data2) = "acs" Or data1(data2) = "ACS" Then         '///拡張子で判断(acs)
+            If data1(datacount) = "acs" Or data1(datacount) = "ACS" Then '///拡張子で判断(acs)
                 Try
                     Economic_Agent.Characters.Load("Agentid", tmppath)
                     Economicagentload = True                                                                        '///aganet

@@ -39,7 +39,7 @@ Partial Public Class EconomicInd
         KitchenTimer = CDate("00:00:00")
 
         'ＫＴＥＣ報告書およびログファイル格納場所設定
-        TOKEN(apppath, IO.Path.DirectorySeparatorChar, tokens, count)
+        token(apppath, IO.Path.DirectorySeparatorChar, tokens, count)
         ktecpath = ""
         ' Rebuilds the application path without its last folder, so KTEC is a sibling of the
         ' program folder. For example, C:\Tools\App gives C:\Tools\KTEC\.
@@ -49,10 +49,10 @@ Partial Public Class EconomicInd
         ktecpath = ktecpath & "KTEC\"
 
         'エージェント名分割
-        TOKEN(AgentFullPath, IO.Path.DirectorySeparatorChar, tokens, count)
+        token(AgentFullPath, IO.Path.DirectorySeparatorChar, tokens, count)
         ' Keeps the file name without its extension. For example, D:\chars\name.acs shows name. A
         ' name containing a dot is cut at its first dot.
-        TOKEN(tokens(count), ".", FileName, i2)
+        token(tokens(count), ".", FileName, i2)
         Agent_Text.Text = FileName(1)
         ' The label colour acts as the flag for AgentOnly.
         If Agent_Label.ForeColor = Color.Red Then
@@ -106,7 +106,7 @@ Partial Public Class EconomicInd
         Dim count As Integer
         Dim newcount As Integer
         Dim i As Integer
-        Dim also As Boolean
+        Dim already As Boolean
         Dim Currency(1000) As String
         ' USD is seeded first, so it is always listed even when the calendar is missing or holds
         ' no USD rows. Index 0 is unused.
@@ -118,8 +118,8 @@ Partial Public Class EconomicInd
             FileOpen(FileNumber, FileName, OpenMode.Input, OpenAccess.Read)
             Do Until EOF(FileNumber)
                 buff = LineInput(FileNumber)
-                TOKEN(buff, ",", tokens, i)
-                also = False
+                token(buff, ",", tokens, i)
+                already = False
                 ' Only rows whose first two fields are dates, whose third is numeric and whose
                 ' fourth is non-empty are counted. The header and malformed lines are skipped.
                 If IsDate(tokens(1)) = True And IsDate(tokens(2)) = True And IsNumeric(tokens(3)) = True And tokens(4) <> "" Then
@@ -127,11 +127,11 @@ Partial Public Class EconomicInd
                     ' first appearance.
                     For newcount = 1 To count
                         If tokens(4) = Currency(newcount) Then
-                            also = True
+                            already = True
                             Exit For
                         End If
                     Next
-                    If also = False Then
+                    If already = False Then
                         count = count + 1
                         Currency(count) = tokens(4)
                     End If
@@ -269,7 +269,7 @@ Partial Public Class EconomicInd
         Dim count As Integer
         Dim newcount As Integer
         Dim i As Integer
-        Dim also As Boolean
+        Dim already As Boolean
         Dim Currency(1000) As String
         count = 1
         Currency(count) = "米国"
@@ -279,16 +279,16 @@ Partial Public Class EconomicInd
             FileOpen(FileNumber, FileName, OpenMode.Input, OpenAccess.Read)
             Do Until EOF(FileNumber)
                 buff = LineInput(FileNumber)
-                TOKEN(buff, ",", tokens, i)
-                also = False
+                token(buff, ",", tokens, i)
+                already = False
                 If IsDate(tokens(1)) = True And IsDate(tokens(2)) = True And IsNumeric(tokens(3)) = True And tokens(4) <> "" Then
                     For newcount = 1 To count
                         If tokens(4) = Currency(newcount) Then
-                            also = True
+                            already = True
                             Exit For
                         End If
                     Next
-                    If also = False Then
+                    If already = False Then
                         count = count + 1
                         Currency(count) = tokens(4)
                     End If
@@ -411,29 +411,29 @@ Partial Public Class EconomicInd
 
     Private Sub GetEconomicInd(ByVal id As Integer, ByVal siteid As Integer)
         Dim i As Integer
-        Dim mofsid As Integer, secondid As Integer
+        Dim firstmonth As Integer, lastmonth As Integer
 
         ' Fixed ranges for id 999. Site 1 fetches 15 months back through 2 months ahead, 18 months
         ' in all. Site 2 fetches from the fixed start month in the code through next month.
         If id = 999 And siteid = 1 Then
-            mofsid = -15
-            secondid = 2
+            firstmonth = -15
+            lastmonth = 2
         ElseIf id = 999 And siteid = 2 Then
             '全期間を取得
-            mofsid = DateDiff("m", Now, CDate("2007/01/01"))
-            secondid = 1
+            firstmonth = DateDiff("m", Now, CDate("2007/01/01"))
+            lastmonth = 1
         ElseIf id >= 0 Then
-            mofsid = 0
-            secondid = id
+            firstmonth = 0
+            lastmonth = id
         Else
             'idの期間を取得
-            mofsid = id
-            secondid = 0
+            firstmonth = id
+            lastmonth = 0
         End If
 
         getdatacount = -1
 
-        For i = mofsid To secondid
+        For i = firstmonth To lastmonth
             If siteid = 1 Then
                 ' Only the yyyyMM part of Now.AddMonths is used, so the day of the month cannot
                 ' shift which month is requested.
