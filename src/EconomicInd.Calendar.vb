@@ -23,14 +23,6 @@ Partial Public Class EconomicInd
         Dim regRule As Regex
         Dim mmRegResult As Match
 
-        strPattern = "<NO>.*?<DATE>(?<EconomicDate>.*?)<.*?" _
-                   & "<TIME>(?<EconomicTime>.*?)<.*?" _
-                   & "<CUR>(?<country>.*?)<.*?" _
-                   & "<NAME>(?<name>.*?)<.*?" _
-                   & "<COMP>(?<comp>.*?)<.*?" _
-                   & "<MON>(?<mon>.*?)<.*?" _
-                   & "<IMPORTANCE>(?<importance>.*?)</IMPORTANCE>"
-        regRule = New Regex(strPattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         tokencount = 0
         strURI = My.MySettings.Default.EconomicIndURI & yyyyMM & ".xml"
 
@@ -112,18 +104,12 @@ Partial Public Class EconomicInd
         Dim regRule As Regex
         Dim mmRegResult As Match
 
-        ' importance is the two characters after "tHead"; only the first is kept below, and it
-        ' must be numeric.
-        strPattern = "tr class=""tHead(?<importance>..)"">.*?" _
-                   & "date"">(?<EconomicDate>.*?)</td.*?" _
-                   & "time"">(?<EconomicTime>.*?)</td.*?" _
-                   & "area""><.*?br>(?<country>.*?)</td.*?" _
-                   & "index"">(?<name>.*?)</td"
-        regRule = New Regex(strPattern, RegexOptions.IgnoreCase Or RegexOptions.Singleline)
         tokencount = 0
         strURI = My.MySettings.Default.EconomicInd2URI & "?y=" & Mid(yyyyMM, 1, 4) & "&m=" & Mid(yyyyMM, 5, 2) & "&d=1&type=month"
 
         GetoHttp(strURI, "Get_" & yyyyMM & "の経済カレンダー２ ")
+        ' importance is the two characters after "tHead"; only the first is kept below, and it
+        ' must be numeric.
         strPattern = "tr class=""tHead(?<importance>..)"">.*?" _
                    & "date"">(?<EconomicDate>.*?)</td.*?" _
                    & "time"">(?<EconomicTime>.*?)</td.*?" _
@@ -190,7 +176,6 @@ Partial Public Class EconomicInd
         getdatacount = 0
         If IO.File.Exists(strFile) Then
             iFileNo = FreeFile()
-            strFile = apppath & "\経済指標発表カレンダー.txt"
             FileOpen(iFileNo, strFile, OpenMode.Input, OpenAccess.Read)
             Do While Not EOF(iFileNo)  ' 読み込み位置がファイル末尾に達するまで繰り返します。
                 line_data = LineInput(iFileNo)    ' 1行を読み込んでリストに追加
@@ -238,7 +223,6 @@ Partial Public Class EconomicInd
         strFile = apppath & "\経済指標発表カレンダー.txt"
         If IO.File.Exists(strFile) Then
             iFileNo = FreeFile()
-            strFile = apppath & "\経済指標発表カレンダー.txt"
             FileOpen(iFileNo, strFile, OpenMode.Input, OpenAccess.Read)
             Do While Not EOF(iFileNo)  ' 読み込み位置がファイル末尾に達するまで繰り返します。
                 line_data = LineInput(iFileNo)    ' 1行を読み込んでリストに追加

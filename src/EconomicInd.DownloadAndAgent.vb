@@ -14,7 +14,6 @@ Partial Public Class EconomicInd
         Else
             '///マウスの右ボタンが押された場合
             If Control.ModifierKeys = (Keys.Control Or Keys.Shift) Then      '///ControlキーとShiftキーが押されている時
-                Dim Soundstream As System.IO.Stream
                 ' With no pending item, the generic embedded announcement is played.
                 If NowVoice <> "" Then
                     ' FixChar and IndexVoice are read right after this call to build the WAV file
@@ -47,23 +46,19 @@ Partial Public Class EconomicInd
                                 Call Agent_Speak(NowVoice)
                             ElseIf (Not (BodyOnly)) And Economicagentload Then
                                 '////品目+時刻+１分前ですを読み上げ
-                                Dim msg As String = NowVoice & "時刻の１分前です。"
-                                Call Agent_Speak(msg)
+                                Call Agent_Speak(NowVoice & "時刻の１分前です。")
                             Else
                                 '//「重要な経済指標の発表時刻１分前です」再生
-                                Soundstream = My.Resources.重要な経済指標の発表時刻１分前です
-                                My.Computer.Audio.Play(Soundstream, AudioPlayMode.Background)
+                                My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１分前です, AudioPlayMode.Background)
                             End If
                         Else
                             '//「重要な経済指標の発表時刻１分前です」再生
-                            Soundstream = My.Resources.重要な経済指標の発表時刻１分前です
-                            My.Computer.Audio.Play(Soundstream, AudioPlayMode.Background)
+                            My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１分前です, AudioPlayMode.Background)
                         End If
                     End If
                 Else
                     '//「重要な経済指標の発表時刻１分前です」再生
-                    Soundstream = My.Resources.重要な経済指標の発表時刻１分前です
-                    My.Computer.Audio.Play(Soundstream, AudioPlayMode.Background)
+                    My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１分前です, AudioPlayMode.Background)
                 End If
             Else
                 My.Computer.Audio.Stop()    '//////再生停止 
@@ -81,7 +76,7 @@ Partial Public Class EconomicInd
         ObjWebResponse = ""
         Dim GetPostError As String = ""
         'SSL通信を扱うための設定。「TLS 1.2」を扱うための設定
-        ServicePointManager.SecurityProtocol = CType(SecurityProtocolType.Tls12, System.Net.SecurityProtocolType)
+        ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
         '前回のステータスと一致した場合、Trueを返さないで、抜け出す
         If BeforeStatusid = statusid Then
@@ -247,19 +242,11 @@ Partial Public Class EconomicInd
     Private Function fncWebGuessEncoding(ByVal data As Byte()) As String
         Dim size As Integer = Math.Min(1024, data.Length)
 
-        Dim Encodings As String()
-        Dim key As String() = New String(4) {}
-        key(0) = "UTF-8"
-        key(1) = "ISO-2022-JP"
-        key(2) = "UTF-8"
-        key(3) = "Shift_JIS"
-        key(4) = "EUC-JP"
-        Encodings = key
+        Dim Encodings As String() = New String(4) {}
         Dim bestcompare As Integer = 0
         Dim bestindex As Integer = 0
 
-        ' Encodings and key are the same array, so these lines replace the values set above. The
-        ' final order is the trial order.
+        ' Tried in this order.
         Encodings(0) = "EUC-JP"
         Encodings(1) = "ISO-2022-JP"
         Encodings(2) = "UTF-8"

@@ -170,7 +170,7 @@ Partial Public Class EconomicInd
                             ' This compares zero-padded yyyy/MM/dd strings, so text order matches
                             ' date order. Today's and future lines are written to the file without
                             ' being announced.
-                            If CStr(Format(CDate(item(1)), "yyyy/MM/dd")) >= Format(Today(), "yyyy/MM/dd") Then
+                            If Format(CDate(item(1)), "yyyy/MM/dd") >= Format(Today(), "yyyy/MM/dd") Then
                                 noticecountall = noticecountall + 1
                                 noticedateall(noticecountall) = CDate(item(1) & " " & item(2))
                                 noticevoiceall(noticecountall) = item(5)
@@ -308,7 +308,7 @@ Partial Public Class EconomicInd
                         noticevoiceall(noticecountall) = item(5)
                         data(noticecountall - 1) = line_data
                     Else
-                        If CStr(Format(CDate(item(1)), "yyyy/MM/dd")) >= Format(Today(), "yyyy/MM/dd") Then
+                        If Format(CDate(item(1)), "yyyy/MM/dd") >= Format(Today(), "yyyy/MM/dd") Then
                             noticecountall = noticecountall + 1
                             noticedateall(noticecountall) = CDate(item(1) & " " & item(2))
                             noticevoiceall(noticecountall) = item(5)

@@ -1,5 +1,3 @@
-Imports System.IO
-
 Partial Public Class EconomicInd
     Inherits System.Windows.Forms.Form
 
@@ -144,24 +142,20 @@ Partial Public Class EconomicInd
                         ElseIf BodyOnly = False And Economicagentload = True Then
                             ' The agent speaks the text itself, so the suffix is appended to
                             ' NowVoice rather than played as a file.
-                            Dim Agentvoice As String = NowVoice & "時刻の３０分前です。"
-                            Call Agent_Speak(Agentvoice)
+                            Call Agent_Speak(NowVoice & "時刻の３０分前です。")
                             Exit Sub
                         Else
                             ' Built-in fallback stream from the resources, used whenever the agent
                             ' is not loaded.
-                            Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻３０分前です
-                            My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                            My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻３０分前です, AudioPlayMode.Background)
                             Exit Sub
                         End If
                     Else
-                        Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻３０分前です
-                        My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                        My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻３０分前です, AudioPlayMode.Background)
                         Exit Sub
                     End If
                 Else
-                    Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻３０分前です
-                    My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                    My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻３０分前です, AudioPlayMode.Background)
                     Exit Sub
                 End If
             End If
@@ -212,22 +206,18 @@ Partial Public Class EconomicInd
                             Call Agent_Speak(NowVoice)
                             Exit Sub
                         ElseIf BodyOnly = False And Economicagentload = True Then
-                            Dim Agentvoice As String = NowVoice & "時刻の１０分前です。"
-                            Call Agent_Speak(Agentvoice)
+                            Call Agent_Speak(NowVoice & "時刻の１０分前です。")
                             Exit Sub
                         Else
-                            Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻１０分前です
-                            My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                            My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１０分前です, AudioPlayMode.Background)
                             Exit Sub
                         End If
                     Else
-                        Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻１０分前です
-                        My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                        My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１０分前です, AudioPlayMode.Background)
                         Exit Sub
                     End If
                 Else
-                    Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻１０分前です
-                    My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                    My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻１０分前です, AudioPlayMode.Background)
                     Exit Sub
                 End If
             End If
@@ -276,22 +266,18 @@ Partial Public Class EconomicInd
                             Call Agent_Speak(NowVoice)
                             Exit Sub
                         ElseIf BodyOnly = False And Economicagentload = True Then
-                            Dim Agentvoice As String = NowVoice & "時刻の５分前です。"
-                            Call Agent_Speak(Agentvoice)
+                            Call Agent_Speak(NowVoice & "時刻の５分前です。")
                             Exit Sub
                         Else
-                            Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻５分前です
-                            My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                            My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻５分前です, AudioPlayMode.Background)
                             Exit Sub
                         End If
                     Else
-                        Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻５分前です
-                        My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                        My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻５分前です, AudioPlayMode.Background)
                         Exit Sub
                     End If
                 Else
-                    Dim SoundFile As Stream = My.Resources.重要な経済指標の発表時刻５分前です
-                    My.Computer.Audio.Play(SoundFile, AudioPlayMode.Background)
+                    My.Computer.Audio.Play(My.Resources.重要な経済指標の発表時刻５分前です, AudioPlayMode.Background)
                     Exit Sub
                 End If
             End If
